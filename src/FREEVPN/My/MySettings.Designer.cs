@@ -1,0 +1,62 @@
+using System;
+using System.CodeDom.Compiler;
+using System.ComponentModel;
+using System.Configuration;
+using System.Diagnostics;
+using System.Runtime.CompilerServices;
+using System.Threading;
+
+namespace FREEVPN.My
+{
+    [GeneratedCode("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "11.0.0.0")]
+    [EditorBrowsable(EditorBrowsableState.Advanced)]
+    internal sealed class MySettings : ApplicationSettingsBase
+    {
+        private static bool addedHandler;
+
+        private static MySettings defaultInstance = (MySettings)SettingsBase.Synchronized(new MySettings());
+
+        private static object addedHandlerLockObject = RuntimeHelpers.GetObjectValue(new object());
+
+        public MySettings()
+        {
+        }
+
+        [DebuggerNonUserCode()]
+        [EditorBrowsable(EditorBrowsableState.Advanced)]
+        private static void AutoSaveSettings(object sender, EventArgs e)
+        {
+            if (MyProject.Application.SaveMySettingsOnExit)
+            {
+                MySettingsProperty.Settings.Save();
+            }
+        }
+
+        public static MySettings Default
+        {
+            get
+            {
+                if (!addedHandler)
+                {
+                    object @lock = addedHandlerLockObject;
+                    Microsoft.VisualBasic.CompilerServices.ObjectFlowControl.CheckForSyncLockOnValueType(@lock);
+                    bool lockTaken = false;
+                    try
+                    {
+                        Monitor.Enter(@lock, ref lockTaken);
+                        if (!addedHandler)
+                        {
+                            MyProject.Application.Shutdown += AutoSaveSettings;
+                            addedHandler = true;
+                        }
+                    }
+                    finally
+                    {
+                        if (lockTaken) Monitor.Exit(@lock);
+                    }
+                }
+                return defaultInstance;
+            }
+        }
+    }
+}
