@@ -142,7 +142,7 @@ Public Class Form1
 
     ''' <summary>
     ''' If the phonebook has no entry under VpnName, the lookup throws and a PPTP entry for this
-    ''' server is created.
+    ''' server is created. An existing entry is pointed at this server.
     ''' </summary>
     Private Sub DialConnection(ByVal server As String, ByVal user As String, ByVal pass As String)
         'Update phonebook
@@ -154,6 +154,8 @@ Public Class Form1
         Try
             'try to locate vpn entry
             entry = RasPhoneBook1.Entries(VpnName)
+            entry.PhoneNumber = server
+            entry.Update()
         Catch ex As Exception
             'VPN Not found, create entry
             entry = DotRas.RasEntry.CreateVpnEntry(VpnName, server, DotRas.RasVpnStrategy.PptpOnly, DotRas.RasDevice.GetDeviceByName("(pptp)", DotRas.RasDeviceType.Vpn, False))
@@ -193,8 +195,9 @@ Public Class Form1
             request.Headers.Add("CD", Util.EncryptRJ256(Util.CpuId))
 
             ' GetResponse throws on an error status, so that also ends in the empty result.
-            Dim reader As New StreamReader(request.GetResponse().GetResponseStream)
-            Return Util.DecryptRJ256(reader.ReadToEnd())
+            Using response As WebResponse = request.GetResponse(), reader As New StreamReader(response.GetResponseStream)
+                Return Util.DecryptRJ256(reader.ReadToEnd())
+            End Using
         Catch ex As Exception
             Return ""
         End Try

@@ -29,11 +29,26 @@ Public Class RasDevice
 End Class
 
 Public Class RasEntry
-    Friend Name, PhoneNumber, Device As String
+    Friend Name, Device, BookPath As String
     Friend VpnStrategy As RasVpnStrategy
+    Public Property PhoneNumber As String
 
     Public Shared Function CreateVpnEntry(ByVal name As String, ByVal serverAddress As String, ByVal strategy As RasVpnStrategy, ByVal device As RasDevice) As RasEntry
         Return New RasEntry With {.Name = name, .PhoneNumber = serverAddress, .VpnStrategy = strategy, .Device = device.Name}
+    End Function
+
+    ''' <summary>
+    ''' Writes PhoneNumber into the entry's section of the phonebook it was read from.
+    ''' </summary>
+    Public Function Update() As Boolean
+        Dim inside As Boolean = False
+        Dim lines As String() = File.ReadAllLines(BookPath)
+        For i As Integer = 0 To lines.Length - 1
+            If lines(i).StartsWith("[") Then inside = (lines(i) = "[" & Name & "]")
+            If inside AndAlso lines(i).StartsWith("PhoneNumber=") Then lines(i) = "PhoneNumber=" & PhoneNumber
+        Next
+        File.WriteAllText(BookPath, String.Join(vbCrLf, lines) & vbCrLf)
+        Return True
     End Function
 End Class
 
@@ -90,7 +105,7 @@ Public Class RasEntryCollection
         Get
             Dim number As String = FindPhoneNumber(book.Path, name)
             If number Is Nothing Then Throw New KeyNotFoundException("The phonebook holds no entry " & name & ".")
-            Return New RasEntry With {.Name = name, .PhoneNumber = number}
+            Return New RasEntry With {.Name = name, .PhoneNumber = number, .BookPath = book.Path}
         End Get
     End Property
 

@@ -78,6 +78,11 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ConnectDialsTheServersAccount()
+        ' A failed dial leaves the entry made for another server; the next reply's server replaces it.
+        Open()
+        StartServer("localhost vpnuser """"")
+        form.StartButton.PerformClick()
+        Assert.True(WaitFor(Function() form.StartButton.Enabled))
         Connect()
         Assert.False(form.StartButton.Enabled)
         Assert.True(form.EndButton.Enabled)
@@ -85,6 +90,7 @@ Public Class Form1Tests
         Dim book As String = File.ReadAllText("PhoneBook.pbk")
         Assert.Contains("[FreeVPN]", book)
         Assert.Contains("PhoneNumber=127.0.0.1", book)
+        Assert.DoesNotContain("localhost", book)
     End Sub
 
     <Fact>
