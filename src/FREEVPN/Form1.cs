@@ -64,6 +64,7 @@ namespace FREEVPN
             process.StartInfo.WindowStyle = ProcessWindowStyle.Normal;
             process.Start();
             process.WaitForExit();
+            process.Dispose();
 
             cnct.Enabled = true;
             dcnct.Enabled = false;
@@ -77,7 +78,7 @@ namespace FREEVPN
             // The phonebook is rewritten on every connect, so the entry always dials the host
             // currently in the box.
             File.WriteAllText(Environment.GetFolderPath(Environment.SpecialFolder.Personal) + @"\vpnconnector\connection.pbk",
-                              "[VPN]\r\nMEDIA=rastapi\r\nPort=VPN2-0\r\nDevice=WAN Miniport (IKEv2)\r\nDEVICE=vpn\r\nPhoneNumber=" +
+                              "[VPN]\r\nMEDIA=rastapi\r\nPort=VPN2-0\r\nDevice=WAN Miniport (PPTP)\r\nDEVICE=vpn\r\nPhoneNumber=" +
                               host.Text);
 
             // The entry name "VPN" must match the section header written to the phonebook above.
@@ -96,6 +97,7 @@ namespace FREEVPN
             // block the child.
             string retn = process.StandardOutput.ReadToEnd();
             process.WaitForExit();
+            process.Dispose();
             // The output is read with the process's default encoding, so it is decoded again
             // before the text check.
             string Str = Dos_Win(retn);
@@ -126,6 +128,7 @@ namespace FREEVPN
             process.StartInfo.WindowStyle = ProcessWindowStyle.Normal;
             process.Start();
             process.WaitForExit();
+            process.Dispose();
 
             cnct.Enabled = true;
             dcnct.Enabled = false;

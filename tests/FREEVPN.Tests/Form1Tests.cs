@@ -72,6 +72,7 @@ namespace FREEVPN.Tests
                 Assert.Equal("Соединение успешно установлено!", ClickAndReadBox(form, form.cnct));
                 string book = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "vpnconnector", "connection.pbk");
                 Assert.EndsWith("PhoneNumber=127.0.0.1", File.ReadAllText(book));
+                Assert.Contains("Device=WAN Miniport (PPTP)", File.ReadAllText(book));
                 Assert.False(form.cnct.Enabled);
                 Assert.True(form.dcnct.Enabled);
             }
