@@ -95,16 +95,16 @@ namespace FREEVPN
             process.Start();
             // Output is read to the end before waiting for exit, so a full output buffer cannot
             // block the child.
-            string retn = process.StandardOutput.ReadToEnd();
+            string output = process.StandardOutput.ReadToEnd();
             process.WaitForExit();
             process.Dispose();
             // The output is read with the process's default encoding, so it is decoded again
             // before the text check.
-            string Str = Dos_Win(retn);
+            string decodedOutput = Dos_Win(output);
 
             // Success is detected only by this phrase in the decoded output, so a different system
             // language or message wording shows the failure box even when rasdial connected.
-            if (Str.Contains("Установлена связь с VPN"))
+            if (decodedOutput.Contains("Установлена связь с VPN"))
             {
                 Interaction.MsgBox("Соединение успешно установлено!", MsgBoxStyle.OkOnly);
                 cnct.Enabled = false;
@@ -178,25 +178,23 @@ namespace FREEVPN
         {
             WebText.Text = WebBrowser1.Document.Body.InnerText;
 
-            string str2;
-
-            str2 = WebText.Text;
+            string pageText = WebText.Text;
 
             // Parsing runs only when the page text contains this server row.
-            if (Convert.ToBoolean(WebText.Text.Contains("CA - Montreal - Quebec184.107.164.108PPTPfreevpnnetwork.com")))
+            if (WebText.Text.Contains("CA - Montreal - Quebec184.107.164.108PPTPfreevpnnetwork.com"))
             {
-                str2 = Strings.Replace(str2, SearchText.Text, "", 1, -1, CompareMethod.Binary);
+                pageText = Strings.Replace(pageText, SearchText.Text, "");
 
                 // Spaces are removed before the row strings below are stripped, so those strings
                 // are written without spaces.
-                str2 = Strings.Replace(str2, " ", "", 1, -1, CompareMethod.Binary);
+                pageText = Strings.Replace(pageText, " ", "");
 
-                str2 = Strings.Replace(str2, "US-Illinois-Chicago65.60.11.19PPTPfreevpnnetwork.com", "", 1, -1, CompareMethod.Binary);
-                str2 = Strings.Replace(str2, "UK-England-London77.92.87.170PPTPfreevpnnetwork.com", "", 1, -1, CompareMethod.Binary);
-                str2 = Strings.Replace(str2, "CA-Montreal-Quebec184.107.164.108PPTPfreevpnnetwork.com", "", 1, -1, CompareMethod.Binary);
-                str2 = Strings.Replace(str2, "HK-HongKong-China161.202.39.248PPTPfreevpnnetwork.com", "", 1, -1, CompareMethod.Binary);
+                pageText = Strings.Replace(pageText, "US-Illinois-Chicago65.60.11.19PPTPfreevpnnetwork.com", "");
+                pageText = Strings.Replace(pageText, "UK-England-London77.92.87.170PPTPfreevpnnetwork.com", "");
+                pageText = Strings.Replace(pageText, "CA-Montreal-Quebec184.107.164.108PPTPfreevpnnetwork.com", "");
+                pageText = Strings.Replace(pageText, "HK-HongKong-China161.202.39.248PPTPfreevpnnetwork.com", "");
 
-               WebText.Text = str2;
+                WebText.Text = pageText;
                 // The line indices depend on the layout of the page after stripping. Fewer lines
                 // than six makes these lookups throw.
                 USPassw = WebText.Lines[0];
