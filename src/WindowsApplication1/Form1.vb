@@ -7,7 +7,7 @@ Imports System.Threading
 Namespace WindowsApplication1
 Public Class Form1
     Private VpnName As String = "FreeVPN"
-    Private phoneBookPath As String = ".\\PhoneBook.pbk"
+    Private phoneBookPath As String = ".\PhoneBook.pbk"
     Private sessionStartTime As Date = New Date
 
 
@@ -30,7 +30,7 @@ Public Class Form1
         ' Router is started only when no process of that name is running, so reopening the form
         ' does not start a second copy.
         If Util.isProcessRunning("Router") = False Then
-            Dim bin As String = Util.getApplicationDir & "\\" & "Router.exe"
+            Dim bin As String = Util.getApplicationDir & "\Router.exe"
             Process.Start(bin)
         End If
 
